@@ -126,6 +126,7 @@ Public Class Form1
                ' connection.
                If i = 0 Then
                   TCPWorker.ReportProgress(0, "Socket Closed")
+                  Exit While
                Else
                   TCPWorker.ReportProgress(1, DomeCommand)
                   DomeCmd = DomeCommand
