@@ -127,28 +127,20 @@ Public Class Form1Tests
    End Sub
 
    <Fact>
-   Public Sub Cp3_AnswersEachCommandAndLogsItNumbered()
+   Public Sub Cp3_AnswersEachCommandAndLogsItNumbered_AndNothingElse()
       Listen(7783)
       Connect(7783)
       Dim answers(,) As String = {{":V#", "V2"}, {":Gt#", "+38*20:55#"}, {":Gg#", "+076*55:32#"},
          {":GS#", "14:07:53.0#"}, {":GL#", "11:13:44.8#"}, {":GM#", "00:00:00.0#"},
          {":GR#", "14:06:11.0#"}, {":GD#", "+11*00:00#"}, {":GZ#", "+181*07:59#"},
          {":GA#", "+62*38:47#"}, {":pS#", "East#"}, {":GOS#", "029000220O000#"}, {":MS#", "0"},
-         {":Sr14:06:11#", "1"}, {":Sd+11*00:00#", "1"}, {":Q#", ""}}
+         {":Sr14:06:11#", "1"}, {":Sd+11*00:00#", "1"}, {":Q#", ""}, {":V#:GR#", ""}}
       For i As Integer = 0 To answers.GetUpperBound(0)
          Assert.Equal(answers(i, 1), Ask(answers(i, 0)))
       Next
-      Assert.Equal("1  :V#", LogLineFromEnd(32))
-      Assert.Equal("2   V2", LogLineFromEnd(31))
-      Assert.Equal("32   ", LogLineFromEnd(1))
-   End Sub
-
-   <Fact>
-   Public Sub Cp3_GivesNoReplyToTwoCommandsArrivingTogether()
-      Listen(7784)
-      Connect(7784)
-      Assert.Equal("", Ask(":V#:GR#"))
-      Assert.Equal("V2", Ask(":V#"))
+      Assert.Equal("1  :V#", LogLineFromEnd(34))
+      Assert.Equal("2   V2", LogLineFromEnd(33))
+      Assert.Equal("34   ", LogLineFromEnd(1))
    End Sub
 
    <Fact>
