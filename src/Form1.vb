@@ -25,18 +25,18 @@ Public Class Form1
       TextBoxIP.Text = My.Settings.IPaddress
       TextBoxPort.Text = My.Settings.IPport
       ' Applies the saved address and port so Start has valid values without pressing Set TCP.
-      ButtonLocal.PerformClick()
+      ButtonLocal_Click(ButtonLocal, System.EventArgs.Empty)
       ThisHost = System.Net.Dns.GetHostName()
       HostIPs = System.Net.Dns.GetHostAddresses(ThisHost)
       ComboBoxLocalIP.Items.Clear()
       Dim i As Integer
       For i = 0 To UBound(HostIPs)
-         If HostIPs(i).ToString.Length < 16 Then           'only add IPv4 addresses to the drop down box
+         If HostIPs(i).AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork Then           'only add IPv4 addresses to the drop down box
             ComboBoxLocalIP.Items.Add(HostIPs(i).ToString)
          End If
       Next
-      ' Assumes at least one IPv4 address was found.
-      ComboBoxLocalIP.SelectedIndex = 0
+      ' Chooses the first IPv4 address, if one was found.
+      If ComboBoxLocalIP.Items.Count > 0 Then ComboBoxLocalIP.SelectedIndex = 0
    End Sub
 
    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -70,9 +70,10 @@ Public Class Form1
       ActiveTCP = False
       TimerMove.Enabled = False
       TCPWorker.CancelAsync()
-      ' Stopping the listener makes a pending accept throw. The outer Catch swallows that, and the
-      ' worker ends.
-      server.Stop()
+      ' Stopping the listener makes a pending accept throw, and closing the client a pending read.
+      ' The worker sees the cancellation, reports neither, and ends.
+      If Not server Is Nothing Then server.Stop()
+      If Not client Is Nothing Then client.Close()
    End Sub
 
    Private Sub Update_List()
@@ -220,12 +221,14 @@ Public Class Form1
                End If
             Catch ex As Exception
                TcpEx = ex.Message
-               TCPWorker.ReportProgress(0, TcpEx)
+               If Not TCPWorker.CancellationPending Then TCPWorker.ReportProgress(0, TcpEx)
                Exit While
             End Try
          End While
          client.Close()
-      Catch
+      Catch ex As Exception
+         ' Reports a listener that could not start, as on a port in use.
+         If Not TCPWorker.CancellationPending Then TCPWorker.ReportProgress(2, ex.Message)
          Dim dummy As Integer = 3
       End Try
    End Sub
@@ -259,7 +262,7 @@ Public Class Form1
    Private Sub TCPWorker_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles TCPWorker.ProgressChanged
       Dim EventMsg As String = e.UserState
       ' Runs on the UI thread. Code 0 means the connection ended or failed. Code 1 carries traffic
-      ' to log.
+      ' to log. Code 2 means the listener could not start.
       Select Case e.ProgressPercentage
          Case 0   'update from TCP
             ActiveTCP = False
@@ -275,6 +278,9 @@ Public Class Form1
             Count = Count + 1
             ListBox1.Items.Add(Count & "  " & EventMsg)
             ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+         Case 2   'listener failed
+            ListBox1.Items.Add(EventMsg)
+            ButtonStop.PerformClick()
       End Select
    End Sub
 #End Region

@@ -22,8 +22,8 @@ Public Class Form1Tests
       Form.Dispose()
    End Sub
 
-   Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-      Dim deadline As Date = Now.AddSeconds(5)
+   Private Shared Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 5) As Boolean
+      Dim deadline As Date = Now.AddSeconds(seconds)
       Do Until condition()
          If Now > deadline Then Return False
          Application.DoEvents()
@@ -127,6 +127,23 @@ Public Class Form1Tests
    End Sub
 
    <Fact>
+   Public Sub Start_LogsWhyItCannotListenAndLightsStartAgain()
+      Dim other As New TcpListener(Net.IPAddress.Loopback, 7790)
+      other.Start()
+      Try
+         ' Port 99999 makes no listener at all; 7790 makes one that finds the port in use.
+         For Each port As Integer In {99999, 7790}
+            Listen(port)
+            Assert.True(WaitFor(Function() Form.ButtonStart.Enabled), "Start stays grey on " & port)
+            Assert.False(Form.ButtonStop.Enabled)
+            Assert.Equal("Listener started", LogLineFromEnd(2))
+         Next
+      Finally
+         other.Stop()
+      End Try
+   End Sub
+
+   <Fact>
    Public Sub Cp3_AnswersEachCommandAndLogsItNumbered_AndNothingElse()
       Listen(7783)
       Connect(7783)
@@ -175,12 +192,17 @@ Public Class Form1Tests
    End Sub
 
    <Fact>
-   Public Sub Stop_ClosesTheListener()
+   Public Sub Stop_ClosesTheListenerAndTheClient()
       Listen(7787)
-      Assert.True(WaitFor(Function() Listening(7787)))
+      Connect(7787)
+      Assert.Equal("V2", Ask(":V#"))
       Form.ButtonStop.PerformClick()
       Assert.True(Form.ButtonStart.Enabled)
       Assert.False(Form.ButtonStop.Enabled)
+      Client.ReceiveTimeout = 5000
+      Assert.Equal(0, Client.GetStream().Read(New Byte(9) {}, 0, 10))
+      Client.Close()
+      Assert.False(WaitFor(Function() Form.ButtonStop.Enabled, 1), "the listener started again")
       Assert.Throws(Of SocketException)(Function() New TcpClient("127.0.0.1", 7787))
    End Sub
 
