@@ -229,7 +229,6 @@ Public Class Form1
       Catch ex As Exception
          ' Reports a listener that could not start, as on a port in use.
          If Not TCPWorker.CancellationPending Then TCPWorker.ReportProgress(2, ex.Message)
-         Dim dummy As Integer = 3
       End Try
    End Sub
 
