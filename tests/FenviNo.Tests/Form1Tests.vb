@@ -1,5 +1,5 @@
 ''' <summary>
-''' One test a job of shared/JOBS.md, each through a Form1 shown as the program shows it. The
+''' One test for each job of the program, each through a Form1 shown as the program shows it. The
 ''' listener's log arrives as progress events on this thread, so the helpers pump the message loop.
 ''' </summary>
 Public Class Form1Tests
